@@ -1,0 +1,52 @@
+Imports NUnit.Framework
+Imports System.IO
+
+''' <summary>
+''' Reads fixture archives from the test-data directory and works on copies in a temporary
+''' directory.
+''' </summary>
+<TestFixture()> Public Class ZipUtilTest
+    Inherits IxneLiaTest
+
+    Dim myTestDirectory = Nothing
+    Dim myTempDirectory = Nothing
+
+    <Test()> Public Sub ReplaceZipEntry()
+        Dim zipFilename = Path.Combine(myTestDirectory, "zipTest.zip")
+        Dim newZipLocation = Path.Combine(myTempDirectory, "zipTest.zip")
+        Dim entry As String = "2.txt"
+
+        ' replaceZipEntry overwrites the archive, so the fixture is copied first; File.Copy throws
+        ' if the target exists.
+        File.Copy(zipFilename, newZipLocation)
+        Dim zipBytes() As Byte
+        zipBytes = FileUtil.ReadFile(newZipLocation)
+
+        Dim entryBytes() As Byte
+        ReDim entryBytes(1)
+        entryBytes(0) = &H33
+        entryBytes(1) = &H33
+
+        ZipUtil.replaceZipEntry(newZipLocation, entry, entryBytes)
+
+        'Read the entry back out
+        zipBytes = FileUtil.ReadFile(newZipLocation)
+        Dim entryBytesOut() As Byte = ZipUtil.getZipEntry(zipBytes, entry)
+
+        ' AreEqual on arrays compares them element by element.
+        NUnit.Framework.Assert.AreEqual(entryBytes, entryBytesOut)
+
+    End Sub
+
+    <SetUp()> Public Overrides Sub SetUp()
+        MyBase.SetUp()
+
+        myTestDirectory = Path.Combine(TestDataDirectory, "SharedCode\ZipUtil")
+        myTempDirectory = Path.Combine(TemporaryDirectory, "SharedCode\ZipUtil")
+        Directory.CreateDirectory(myTempDirectory)
+
+        ' Removes leftovers so the File.Copy in the tests does not meet an existing file.
+        FileUtil.EmptyDirectory(myTempDirectory)
+    End Sub
+
+End Class
