@@ -5,7 +5,7 @@ Imports NUnit.Framework
     ''' <summary>
     ''' Paths are built by concatenation, so the trailing backslash is required.
     ''' </summary>
-    Dim tempDir As String = "d:\temp\Tests\FileUtil\"
+    Dim tempDir As String = Path.GetTempPath() & "Tests\FileUtil\"
     Dim testArray As Byte() = New Byte() {0, 1, 2, 3, 4, 5, 6, 7, 8, 9, 10}
     Dim bigTestArray As Byte()
     Dim testFilename As String = tempDir & "TestFile"
@@ -211,6 +211,7 @@ Imports NUnit.Framework
         Assert.AreEqual(FileUtil.GetFilePath("\filename.txt"), "")
     End Sub
 
+    <Platform("Win")>
     <Test()> Public Sub testGetParentFolder()
         ' Case is ignored. A file at the drive root yields "d:\", while deeper files yield only
         ' the folder name.

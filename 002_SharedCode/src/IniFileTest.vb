@@ -12,8 +12,9 @@ Imports NUnit.Framework
 	<Setup()> Overrides Sub SetUp()
 		MyBase.SetUp()
 
-		' File.Delete does not throw when the file is missing. Setting filePath below changes the
-		' shared instance for any later test in this fixture.
+		' File.Delete does not throw when the file is missing. Tests that point the shared instance
+		' at another file are undone here.
+		testIni.filePath = filename
 		File.Delete(filename)
 		Assert.IsFalse(FileUtil.FileExists(filename))
 

@@ -37,11 +37,11 @@ Public Class IxneLiaTest
             TestDataDirectory = "D:\Data\Development\DotNet\TestData"
         Else
 
-            Config.setFilename("D:\temp\dotnet\source\TestData\program.ini")
-            TestDataDirectory = "D:\temp\Dotnet\source\TestData"
+            Config.setFilename(AppDomain.CurrentDomain.BaseDirectory & "TestData\program.ini")
+            TestDataDirectory = AppDomain.CurrentDomain.BaseDirectory & "TestData"
         End If
 
-		TemporaryDirectory = "d:\temp\Tests"
+		TemporaryDirectory = Path.GetTempPath() & "Tests"
 		' CreateDirectory does nothing when the folder exists, so repeated setups are harmless.
 		Directory.CreateDirectory(TemporaryDirectory)
 	End Sub

@@ -110,10 +110,12 @@ End Class
         Assert.AreEqual(result, "https://webservice1.ixnelia.com")
     End Sub
 
+    <Explicit()>
     <Test()> Public Sub testGetHTTPPage()
         Assert.IsTrue(WebUtil.GetHTTPPage("http://www.ixnelia.com").Length > 0)
     End Sub
 
+    <Explicit()>
     <Test()> Public Sub testGetHTTPHeader()
         Dim header As Object = WebUtil.GetHTTPHeader("http://cujo.corp.ixnelia.com/jezebel/cluster.jsp?current.service=transcription-1.2", "service.url")
         Assert.IsTrue(header.Equals("http://cujo.corp.ixnelia.com:8080/transcription-1.2/hello") Or header.Equals("http://cujo.corp.ixnelia.com:8081/transcription-1.2/hello"))

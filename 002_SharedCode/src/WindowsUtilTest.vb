@@ -4,6 +4,7 @@ Imports NUnit.Framework
 ''' Starts real Word instances through COM and starts or stops the spooler service, so it needs the
 ''' Word version below installed and rights to control services.
 ''' </summary>
+<Platform("Win")>
 <TestFixture()> Public Class WindowsUtilTest
     Private numberOfWords As Short = 12
     Dim _wordApplication As Object

@@ -33,7 +33,7 @@ Partial Class Form
     Friend WithEvents rtbMainText As System.Windows.Forms.RichTextBox
     Friend WithEvents panelTopSpacer As System.Windows.Forms.Panel
     Friend WithEvents panelImage As System.Windows.Forms.Panel
-    Friend WithEvents pictureMsgType As SharedCode.AutoCloseMsgBox.PictureBoxEx
+    Friend WithEvents pictureMsgType As SharedCode.PictureBoxEx
     Friend WithEvents lblAutoCloseMsg As System.Windows.Forms.Label
     Friend WithEvents linklblStopAutoClose As System.Windows.Forms.LinkLabel
 
@@ -59,7 +59,7 @@ Partial Class Form
         Me.rtbMainText = New System.Windows.Forms.RichTextBox
         Me.panelTopSpacer = New System.Windows.Forms.Panel
         Me.panelImage = New System.Windows.Forms.Panel
-        Me.pictureMsgType = New SharedCode.AutoCloseMsgBox.PictureBoxEx
+        Me.pictureMsgType = New SharedCode.PictureBoxEx
         Me.panelDontShow.SuspendLayout()
         Me.panelYesNoButtons.SuspendLayout()
         CType(Me.timerCloseForm, System.ComponentModel.ISupportInitialize).BeginInit()

@@ -42,7 +42,7 @@ Public Class Form
     Public Result As Result
     Private _dialogType As DialogType
     Private _defaultBttn As DefaultBttn
-    Private _focusOnClose As FocusOnClose = FocusOnClose.Default
+    Private _focusOnClose As FocusOnClose = AutoCloseMsgBox.FocusOnClose.Default
 
 
 #Region "Designer Setting Properties"
@@ -55,29 +55,29 @@ Public Class Form
         Set(ByVal Value As DialogType)
             _dialogType = Value
             Select Case Value
-                Case DialogType.Question
+                Case AutoCloseMsgBox.DialogType.Question
                     panelOkButton.Visible = False
-                    IconType = IconType.Question
-                    Buttons = Buttons.YesNo
-                    FocusOnClose = FocusOnClose.NoBttn
+                    IconType = AutoCloseMsgBox.IconType.Question
+                    Buttons = AutoCloseMsgBox.Buttons.YesNo
+                    FocusOnClose = AutoCloseMsgBox.FocusOnClose.NoBttn
                     FutureIgnoreText = "Do not ask me this question again."
                     MyClass.CancelButton = cmdNo
 
-                Case DialogType.OkCancel
+                Case AutoCloseMsgBox.DialogType.OkCancel
                     panelOkButton.Visible = False
-                    IconType = IconType.Info
-                    Buttons = Buttons.YesNo
-                    FocusOnClose = FocusOnClose.NoBttn
+                    IconType = AutoCloseMsgBox.IconType.Info
+                    Buttons = AutoCloseMsgBox.Buttons.YesNo
+                    FocusOnClose = AutoCloseMsgBox.FocusOnClose.NoBttn
                     FutureIgnoreText = "Do not show this dialog again."
                     MyClass.CancelButton = cmdNo
                     cmdNo.Text = "Cancel"
                     cmdYes.Text = "Ok"
 
-                Case DialogType.OkOnly
+                Case AutoCloseMsgBox.DialogType.OkOnly
                     panelYesNoButtons.Visible = False
-                    IconType = IconType.Info
-                    Buttons = Buttons.Ok
-                    FocusOnClose = FocusOnClose.OkBttn
+                    IconType = AutoCloseMsgBox.IconType.Info
+                    Buttons = AutoCloseMsgBox.Buttons.Ok
+                    FocusOnClose = AutoCloseMsgBox.FocusOnClose.OkBttn
                     FutureIgnoreText = "Do not show this dialog again."
                     MyClass.AcceptButton = cmdOk
             End Select
@@ -93,9 +93,9 @@ Public Class Form
     Public WriteOnly Property Buttons() As Buttons
         Set(ByVal Value As Buttons)
             Select Case Value
-                Case Buttons.Ok
+                Case AutoCloseMsgBox.Buttons.Ok
                     panelYesNoButtons.Enabled = False
-                Case Buttons.YesNo
+                Case AutoCloseMsgBox.Buttons.YesNo
                     panelOkButton.Enabled = False
             End Select
         End Set
@@ -107,13 +107,13 @@ Public Class Form
     Public WriteOnly Property IconType() As IconType
         Set(ByVal Value As IconType)
             Select Case Value
-                Case IconType.Critical
+                Case AutoCloseMsgBox.IconType.Critical
                     pictureMsgType.Icon = IconUtil.MsgboxCritical
-                Case IconType.Exclamation
+                Case AutoCloseMsgBox.IconType.Exclamation
                     pictureMsgType.Icon = IconUtil.MsgboxExclamation
-                Case IconType.Info
+                Case AutoCloseMsgBox.IconType.Info
                     pictureMsgType.Icon = IconUtil.MsgboxInfo
-                Case IconType.Question
+                Case AutoCloseMsgBox.IconType.Question
                     pictureMsgType.Icon = IconUtil.MsgboxQuestion
                 Case Else
                     pictureMsgType.Icon = IconUtil.MsgboxInfo
@@ -207,13 +207,13 @@ Public Class Form
         End If
 
         Select Case _defaultBttn
-            Case DefaultBttn.No
+            Case AutoCloseMsgBox.DefaultBttn.No
                 cmdNo.Select()
                 cmdNo.Focus()
-            Case DefaultBttn.Yes
+            Case AutoCloseMsgBox.DefaultBttn.Yes
                 cmdYes.Select()
                 cmdYes.Focus()
-            Case DefaultBttn.Ok
+            Case AutoCloseMsgBox.DefaultBttn.Ok
                 cmdOk.Select()
                 cmdOk.Focus()
         End Select

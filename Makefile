@@ -1,0 +1,9 @@
+# make test: builds both parts, the example and the stand-ins, then runs every test under Mono.
+NUNIT = $(HOME)/.nuget/packages/nunit.runners/2.6.4/tools/nunit-console.exe
+export MONO_IOMAP = all
+
+build:
+	dotnet build UpdateAgent.slnx
+
+test: build
+	xvfb-run -a mono $(NUNIT) -nologo 002_SharedCode/src/bin/Debug/net48/SharedCode.dll
