@@ -11,15 +11,17 @@ Public Class Util
     Public Shared Event downloadingPatchBegin()
 
     Private Shared messages As New Collection
+    Public Shared patchesApplied As Boolean
 
     Private Shared Sub sleep(Optional ByVal milliseconds As Integer = 200)
         Threading.Thread.Sleep(milliseconds)
     End Sub
     Public Shared Sub patchApplication(ByVal appTitle As String)
-        MsgBox("in patchApplication(ByVal appTitle As String)")
+        patchApplication(appTitle, New Label)
     End Sub
     Private Shared Sub updateLabel(ByRef theLabel As Label, ByVal message As String)
         Debug.WriteLine(message)
+        addMessage(message)
         theLabel.Text = message
         SharedCode.Log.logEvent(message)
         Application.DoEvents()
@@ -41,7 +43,9 @@ Public Class Util
         End If
     End Sub
     Public Shared Sub patchApplications()
-        MsgBox("in patchApplications()")
+        For Each appTitle As String In getAvailableApplications()
+            If Len(getInstallationVersion(appTitle)) > 0 Then patchApplication(appTitle)
+        Next
     End Sub
     Private Shared Function getPatch(ByVal filename As String) As Byte()
         Return getFile(filename, JezebelClusterURL)
