@@ -48,7 +48,7 @@ Public Class Server
         Dim request As HttpListenerRequest = context.Request
         Dim response As HttpListenerResponse = context.Response
         Dim updateAgentFile As Boolean = request.Url.AbsolutePath.EndsWith("/cluster.jsp") AndAlso request.QueryString("appComponent") = "updateAgent"
-        Dim name As String = If(updateAgentFile, request.QueryString("file"), Uri.UnescapeDataString(request.Url.AbsolutePath.TrimStart("/"c)))
+        Dim name As String = If(updateAgentFile, request.QueryString("file"), IO.Path.GetFileName(Uri.UnescapeDataString(request.Url.AbsolutePath)))
         Dim path As String = IO.Path.Combine(folder, If(name, ""))
         If name <> "" AndAlso IO.File.Exists(path) Then
             Dim bytes As Byte() = IO.File.ReadAllBytes(path)
