@@ -103,6 +103,20 @@ Public Class DirectoryCleanerTest
 
     End Sub
 
+    <Test()>
+    Public Sub purgeFolder_DeletesOnlyFilesOlderThanMaxAgeDays()
+        Dim oldFile As String = Path.Combine(myTempDirectory, "old.txt")
+        Dim newFile As String = Path.Combine(myTempDirectory, "new.txt")
+        File.WriteAllText(oldFile, "old")
+        File.WriteAllText(newFile, "new")
+        File.SetLastWriteTime(oldFile, Now.AddDays(-2))
+
+        dClean.purgeFolder(myTempDirectory, 1)
+
+        Assert.IsFalse(File.Exists(oldFile))
+        Assert.IsTrue(File.Exists(newFile))
+    End Sub
+
     <SetUp()>
     Public Overrides Sub SetUp()
         MyBase.SetUp()

@@ -223,6 +223,33 @@ Imports NUnit.Framework
 
 
     <Test()> Public Sub testTrimFolderPath()
+        Assert.AreEqual("C:\short\", FileUtil.TrimFolderPath("C:\short\", 20))
+        Assert.AreEqual("...alpha\beta", FileUtil.TrimFolderPath("C:\projects\alpha\beta\", 10))
+        Assert.AreEqual("...\averylongfoldername", FileUtil.TrimFolderPath("C:\projects\averylongfoldername", 10))
+    End Sub
+
+    <Test()> Public Sub testGetFilesInFolder()
+        Directory.CreateDirectory(tempDir & "sub\deeper")
+        FileUtil.WriteFile(tempDir & "sub\subfile", testArray)
+        FileUtil.WriteFile(tempDir & "sub\deeper\deepfile", testArray)
+        Try
+            ' One level down only, and the root files when asked for.
+            Dim files As ArrayList = FileUtil.GetFilesInFolder(tempDir, Nothing, False)
+            Assert.AreEqual(1, files.Count)
+            StringAssert.EndsWith("subfile", files(0))
+            Dim ignore As New Hashtable
+            Assert.AreEqual(3, FileUtil.GetFilesInFolder(tempDir, ignore, True).Count)
+            Assert.AreEqual(3, ignore.Count)
+            Assert.AreEqual(0, FileUtil.GetFilesInFolder(tempDir, ignore, True).Count)
+        Finally
+            Directory.Delete(tempDir & "sub", True)
+        End Try
+    End Sub
+
+    <Test()> Public Sub testFormatFileSize()
+        Assert.AreEqual("1 KB", FileUtil.FormatFileSize(0))
+        Assert.AreEqual("2 KB", FileUtil.FormatFileSize(1536))
+        Assert.AreEqual(Format(1024, "#,##0") & " KB", FileUtil.FormatFileSize(1048576))
     End Sub
 
     ''' <summary>

@@ -38,6 +38,19 @@ Imports System.IO
 
     End Sub
 
+    <Test()> Public Sub GetZipEntryFromFile()
+        Dim zipFilename = Path.Combine(myTestDirectory, "zipTest.zip")
+        Assert.AreEqual(System.Text.Encoding.ASCII.GetBytes("two" & vbLf), ZipUtil.getZipEntry(zipFilename, "2.txt"))
+        Assert.IsNull(ZipUtil.getZipEntry(zipFilename, "missing.txt"))
+    End Sub
+
+    <Test()> Public Sub CompressGivesGZipData()
+        Dim bytes() As Byte = System.Text.Encoding.ASCII.GetBytes("some text, some text, some text")
+        Dim unzipped As New MemoryStream
+        StreamUtil.writeInToOut(New ICSharpCode.SharpZipLib.GZip.GZipInputStream(New MemoryStream(ZipUtil.compress(bytes))), unzipped)
+        Assert.AreEqual(bytes, unzipped.ToArray)
+    End Sub
+
     <SetUp()> Public Overrides Sub SetUp()
         MyBase.SetUp()
 
