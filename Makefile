@@ -1,5 +1,5 @@
 # make test: builds both parts, the example and the stand-ins, then runs every test under Mono.
-NUNIT = $(HOME)/.nuget/packages/nunit.runners/2.6.4/tools/nunit-console.exe
+NUNIT = $(or $(NUGET_PACKAGES),$(HOME)/.nuget/packages)/nunit.runners/2.6.4/tools/nunit-console.exe
 export MONO_IOMAP = all
 
 build:
