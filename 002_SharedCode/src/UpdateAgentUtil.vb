@@ -119,13 +119,11 @@ Public Class UpdateAgentUtil
     ''' Example: "1.2.30" gives 1*1,000,000,000 + 2*1,000,000 + 30 = 1,002,000,030. At least two
     ''' dots are needed, and the order holds only while the middle part stays below 1000.
     ''' </summary>
-    Public Shared Function calculateLong(ByRef versionString As Object) As Integer
+    Public Shared Function calculateLong(ByRef versionString As Object) As Long
         Dim position As Short
         Dim tempString As Object
         tempString = versionString
         position = InStr(tempString, ".")
-        ' The result is an Integer, so a major part of 3 or more exceeds Integer.MaxValue and
-        ' throws OverflowException.
         calculateLong = 1000000000 * CDbl(Left(tempString, position - 1))
         tempString = Mid(tempString, position + 1)
         position = InStr(tempString, ".")

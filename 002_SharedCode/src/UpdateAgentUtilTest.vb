@@ -55,8 +55,10 @@ Imports nunit.framework
         versionString1 = "1.0.0"
         Assert.IsTrue(UpdateAgentUtil.calculateLong(versionString1) < UpdateAgentUtil.calculateLong("2.0.0"))
         versionString1 = "1.1.1"
-        ' 1,001,000,001 < 2,002,000,002, and a major of 2 still fits in an Integer.
+        ' 1,001,000,001 < 2,002,000,002.
         Assert.IsTrue(UpdateAgentUtil.calculateLong(versionString1) < UpdateAgentUtil.calculateLong("2.2.2"))
+        versionString1 = "3.0.0"
+        Assert.IsTrue(UpdateAgentUtil.calculateLong(versionString1) < UpdateAgentUtil.calculateLong("3.1.0"))
 
         versionString1 = "1.0.101"
         Assert.IsTrue(UpdateAgentUtil.calculateLong(versionString1) < UpdateAgentUtil.calculateLong("1.0.102"))
