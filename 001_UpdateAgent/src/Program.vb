@@ -6,6 +6,9 @@ Module Program
     <STAThread()> Sub Main(ByVal args As String())
         Dim progress As New SharedCode.FormSimpleMsg
         progress.Title = "UpdateAgent"
+        ' Mono keeps the outer size from before the caption was set and takes the title bar out
+        ' of the client area, so the label would be cut off: keep the designed client size.
+        progress.ClientSize = progress.ClientSize
         progress.Show()
         Try
             If args.Length > 0 Then
