@@ -98,7 +98,11 @@ Public Class Util
                     End If
                     updateLabel(theLabel, "Registering  " & getInstallationDirectory(appTitle) & "\" & token.Substring(9) & " ...")
                     Dim comargs As String = "/s """ & getInstallationDirectory(appTitle) & "\" & token.Substring(9) & """"
-                    Dim p As Process = Process.Start("regsvr32.exe", comargs)
+                    ' The version is recorded only once regsvr32 has ended with success.
+                    Using p As Process = Process.Start("regsvr32.exe", comargs)
+                        p.WaitForExit()
+                        If p.ExitCode <> 0 Then Throw New Exception("File " & token.Substring(9) & " could not be registered.")
+                    End Using
                 End If
             End While
 

@@ -39,11 +39,11 @@ Imports NUnit.Framework
     End Sub
 
     <Test()> Public Sub patchApplicationErrors()
-        serveFile("applications.txt", "NotInstalledApp" & vbCrLf & "NoScriptApp" & vbCrLf & "MissingFileApp" & vbCrLf & "OutsideApp" & vbCrLf)
+        serveFile("applications.txt", "NotInstalledApp" & vbCrLf & "NoScriptApp" & vbCrLf & "MissingFileApp" & vbCrLf & "OutsideApp" & vbCrLf & "UnregisteredApp" & vbCrLf)
         Assert.Throws(Of ProjectExceptions.UnknownApp)(Sub() Util.patchApplication("NoSuchApp"))
         Assert.Throws(Of ProjectExceptions.AppNotInstalled)(Sub() Util.patchApplication("NotInstalledApp"))
 
-        For Each appTitle As String In New String() {"NoScriptApp", "MissingFileApp", "OutsideApp"}
+        For Each appTitle As String In New String() {"NoScriptApp", "MissingFileApp", "OutsideApp", "UnregisteredApp"}
             install(appTitle, "1.0.0")
             serveFile(appTitle & ".txt", "1.0.1" & vbCrLf)
         Next
@@ -57,6 +57,11 @@ Imports NUnit.Framework
         StringAssert.EndsWith("is outside the installation folder.", Assert.Throws(Of Exception)(Sub() Util.patchApplication("OutsideApp")).Message)
         Assert.IsFalse(File.Exists(Path.Combine(serverFolder, "outside.txt")))
         Assert.AreEqual("1.0.0", UpdateAgentUtil.getInstallationVersion("OutsideApp"))
+
+        ' regsvr32 fails on a file that is not there, and the version stays.
+        servePatch("UnregisteredApp-1.0.1.zip", "patch.sc", "REGISTER missing.dll" & vbCrLf)
+        StringAssert.EndsWith("could not be registered.", Assert.Throws(Of Exception)(Sub() Util.patchApplication("UnregisteredApp")).Message)
+        Assert.AreEqual("1.0.0", UpdateAgentUtil.getInstallationVersion("UnregisteredApp"))
     End Sub
 
     <Test()> Public Sub patchApplicationsPatchesOnlyInstalledOnes()
