@@ -24,7 +24,10 @@ Imports NUnit.Framework
     <Test()> Public Sub getFileFromWebNeedsValidHeader()
         serveFile("page.html", "<html>page</html>")
         Assert.AreEqual("<html>page</html>", System.Text.Encoding.ASCII.GetString(UpdateAgentUtil.getFile("page.html", serverURL)))
-        StringAssert.StartsWith("Unable to retrieve file", Assert.Throws(Of Exception)(Sub() FileUtil.GetFileFromWeb(serverURL & "page.html")).Message)
+        ' Each refused answer gives its connection back, so the ones after it are not kept waiting.
+        For i As Integer = 1 To 3
+            StringAssert.StartsWith("Unable to retrieve file", Assert.Throws(Of Exception)(Sub() FileUtil.GetFileFromWeb(serverURL & "page.html", 5000)).Message)
+        Next
     End Sub
 
     <Test()> Public Sub getHTTPPageAndHeader()

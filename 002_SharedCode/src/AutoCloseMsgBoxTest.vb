@@ -31,6 +31,9 @@ Imports NUnit.Framework
 		Assert.AreEqual(AutoCloseMsgBox.Result.Ok, resultOf(box, box.cmdOk, False))
 		box = newBox(AutoCloseMsgBox.DialogType.OkOnly)
 		Assert.AreEqual(AutoCloseMsgBox.Result.OkAndFutureIgnore, resultOf(box, box.cmdOk, True))
+
+		' A click ends the countdown, so it cannot later replace the choice.
+		Assert.IsFalse(box.EnableAutoClose)
 	End Sub
 
 	<Test(), Timeout(20000)> Public Sub closesItselfAfterTheCountdown()

@@ -9,7 +9,7 @@ Public Class CollectionUtil
         ' The input stack is drained; the caller gets its items only in the returned stack.
         Dim returnStack As New Stack
 
-        If (stackToReverse Is Nothing) AndAlso (stackToReverse.Count = 0) Then
+        If (stackToReverse Is Nothing) OrElse (stackToReverse.Count = 0) Then
             Return Nothing
         End If
 

@@ -12,6 +12,7 @@ Imports NUnit.Framework
 	<Test()> Public Sub stacks()
 		' ToArray lists a stack from the top down.
 		Assert.AreEqual(New Object() {"a", "b", "c"}, CollectionUtil.ReverseStack(stackOf("a", "b", "c")).ToArray)
+		Assert.IsNull(CollectionUtil.ReverseStack(Nothing))
 
 		Dim master As Stack = stackOf("a")
 		Dim other As Stack = stackOf("b", "c")

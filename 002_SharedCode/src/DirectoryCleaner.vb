@@ -67,7 +67,15 @@ Public Class DirectoryCleaner
         Do While _directoryCleanerRunning
             ' The first purge runs 10 seconds after start, not immediately.
             System.Threading.Thread.Sleep(10000)
-            purgeFolder(_directory, _maxAgeDays)
+            ' After a stop and a new start during the sleep, the new thread does the work.
+            If _directoryCleanerThread IsNot System.Threading.Thread.CurrentThread Then Exit Do
+            ' A file or folder that cannot be purged now is tried again on the next round; an
+            ' exception left to end this thread would end the whole process.
+            Try
+                purgeFolder(_directory, _maxAgeDays)
+            Catch ex As Exception
+                Log.logEvent("Unable to purge " & _directory & ": " & ex.Message)
+            End Try
         Loop
     End Sub
 

@@ -25,6 +25,7 @@ Imports NUnit.Framework
 		Assert.AreEqual("The disk is full.", shown.lblMessage.Text)
 		StringAssert.StartsWith("Save failed:: System.IO.IOException: disk full", shown.txtDetails.Text)
 		Assert.IsTrue(detailsShown)
+		Assert.IsTrue(shown.IsDisposed)
 		StringAssert.Contains("Save failed:: System.IO.IOException: disk full", File.ReadAllText(Log.FilePath))
 	End Sub
 End Class

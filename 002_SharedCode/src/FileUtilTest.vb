@@ -64,6 +64,10 @@ Imports NUnit.Framework
         ' requires new expected values.
         Assert.AreEqual(FileUtil.GetFileHashMD5(testFilename), "5B86FA8AD8F4357EA417214182177BE8")
         Assert.AreEqual(FileUtil.GetFileHash(testFilename), "2C7E7C384F7829694282B1E3A6216DEF8082D055")
+        ' A file that others may only read can still be hashed.
+        Using reader As New FileStream(testFilename, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Assert.AreEqual("2C7E7C384F7829694282B1E3A6216DEF8082D055", FileUtil.GetFileHash(testFilename))
+        End Using
     End Sub
 
     Private Sub assertBytesEquals(ByVal replacedBytes() As Byte, ByVal startIndex As Short, ByVal numBytesReplaced As Short)
@@ -131,6 +135,11 @@ Imports NUnit.Framework
         Assert.AreEqual(FileUtil.FileSize(testFilename), testArray.Length)
     End Sub
 
+    <Test()> Public Sub testGetFileDate()
+        ' A missing file gives the current time.
+        Assert.Less(Math.Abs((Now - FileUtil.GetFileDate(testFilename & "does not exist")).TotalMinutes), 1)
+    End Sub
+
     <Test(), ExpectedException(GetType(FileNotFoundException))> Public Sub FileSizeFileNotFound()
         FileUtil.FileSize(testFilename & "does not exist ")
     End Sub
@@ -147,7 +156,7 @@ Imports NUnit.Framework
             Assert.Fail("Cannot determine is file is locked: " & testFilename)
         Finally
             ' The handle must be closed here, or the teardown delete of this file fails.
-            lockedFile.Close()
+            If lockedFile IsNot Nothing Then lockedFile.Close()
             Assert.IsFalse(FileUtil.IsLocked(testFilename))
         End Try
     End Sub
@@ -257,7 +266,7 @@ Imports NUnit.Framework
     ''' </summary>
     Private Function areArraysTheSame(ByVal bytes1() As Byte, ByVal bytes2() As Byte) As Boolean
         areArraysTheSame = True
-        If bytes1.Length <> bytes2.Length Then areArraysTheSame = False
+        If bytes1.Length <> bytes2.Length Then Return False
         For i As Integer = 0 To bytes1.Length - 1
             If bytes1(i) <> bytes2(i) Then areArraysTheSame = False
         Next

@@ -93,7 +93,7 @@ Public Class IconUtil
 	Public Shared Property MsgboxQuestion() As Icon
 		Get
 			If _msgboxQuestion Is Nothing Then
-				_msgboxQuestion = ExtractIcon("explorer.exe", 7, True)
+				_msgboxQuestion = ExtractIcon("user32.dll", 2, True)
 			End If
 
 			Return _msgboxQuestion
@@ -123,8 +123,9 @@ Public Class IconUtil
 	End Function
 
 	''' <summary>
-	''' Both sizes are extracted in one call and the requested one is wrapped. When the file has no
-	''' icon at index, the slot stays IntPtr.Zero and Icon.FromHandle throws ArgumentException.
+	''' Both sizes are extracted in one call and a copy of the requested one is returned, after which
+	''' both handles are destroyed. When the file has no icon at index, the slot stays IntPtr.Zero and
+	''' Icon.FromHandle throws ArgumentException.
 	''' </summary>
 	Public Shared Function ExtractIcon(ByVal executable As String, ByVal index As Integer, Optional ByVal Large As Boolean = False) As Icon
 		'
@@ -141,10 +142,13 @@ Public Class IconUtil
 
 		Dim theIcon As Icon
 		If Large Then
-			theIcon = System.Drawing.Icon.FromHandle(phiconLarge(0))
+			theIcon = System.Drawing.Icon.FromHandle(phiconLarge(0)).Clone
 		Else
-			theIcon = System.Drawing.Icon.FromHandle(phiconSmall(0))
+			theIcon = System.Drawing.Icon.FromHandle(phiconSmall(0)).Clone
 		End If
+		' FromHandle does not own the handle, so the copy is the icon's own and both handles go.
+		DestroyIcon(phiconLarge(0))
+		DestroyIcon(phiconSmall(0))
 		phiconLarge(0) = System.IntPtr.Zero
 		phiconSmall(0) = System.IntPtr.Zero
 		Return theIcon
@@ -153,6 +157,7 @@ Public Class IconUtil
     ''' Auto picks the Unicode or ANSI entry point for the platform.
     ''' </summary>
     Private Declare Auto Function ExtractIconEx Lib "shell32.dll" (ByVal lpszFile As String, ByVal nIconIndex As Integer, ByVal phiconLarge() As IntPtr, ByVal phiconSmall() As IntPtr, ByVal nIcons As Integer) As Integer
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 #End Region
 
 End Class

@@ -37,10 +37,10 @@ Public Class Log
   End Property
 
   ''' <summary>
-  ''' Replaces the LogFile that all calls go to. FilePath and fileSize still read the startup path
-  ''' held in the shared filename field.
+  ''' Replaces the LogFile that all calls go to, and the path that FilePath and fileSize read.
   ''' </summary>
   Public Shared Sub setFilename(ByVal filename As String)
+    Log.filename = filename
     currentLog = New LogFile(filename)
   End Sub
 

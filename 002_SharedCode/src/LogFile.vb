@@ -81,6 +81,7 @@ Public Class LogFile
 			File.Move(_fileLoc, _fileLoc & ".archive")
 		Catch ex As Exception
 			ShowError("Unable to archive of the current log file. " & ex.Message & vbCrLf & "Log file was not cleaned.")
+			Exit Sub
 		End Try
 
 		Try
@@ -102,7 +103,7 @@ Public Class LogFile
 					File.Move(_fileLoc & ".archive", _fileLoc)
 				End If
 			Catch ex2 As Exception
-				ShowError("Unable to recover archived log file. The archived log file might have been lost. " & ex.Message & vbCrLf & vbCrLf & "This will not affect your use of TouchType. A new log file will be created for you.")
+				ShowError("Unable to recover archived log file. The archived log file might have been lost. " & ex2.Message & vbCrLf & vbCrLf & "This will not affect your use of TouchType. A new log file will be created for you.")
 				Exit Sub
 			End Try
 			ShowError("Error while archiving log file. " & ex.Message & vbCrLf & "The log file was not modified.")
@@ -131,7 +132,7 @@ Public Class LogFile
 					File.Move(_fileLoc & ".archive", _fileLoc)
 				End If
 			Catch ex2 As Exception
-				ShowError("Unable to recover archived log file. The archived log file might have been lost. " & ex.Message & vbCrLf & vbCrLf & "This will not affect your use of TouchType. A new log file will be created for you.")
+				ShowError("Unable to recover archived log file. The archived log file might have been lost. " & ex2.Message & vbCrLf & vbCrLf & "This will not affect your use of TouchType. A new log file will be created for you.")
 				Exit Sub
 			End Try
 			ShowError("Unable to save the last few entries of the archived log file into the new log file. " & ex.Message & vbCrLf & vbCrLf & "This will not affect your use of TouchType.")

@@ -55,7 +55,7 @@ Public Class WebUtil
         Dim firstIndex As Integer = URL.IndexOf("/")
         ' A URL that starts with "/" or has no "/" at all comes back unchanged.
         If firstIndex > 0 Then
-            If URL.Substring(firstIndex, 1) = "/" Then
+            If URL.Substring(firstIndex).StartsWith("//") Then
                 firstIndex = URL.IndexOf("/", firstIndex + 2)
             End If
             ' When no path follows the host, the whole URL is the server.

@@ -20,7 +20,7 @@ Imports NUnit.Framework
         Assert.AreEqual(2, WordUtil.getNumberOfWordsRunning)
         Assert.IsTrue(WordUtil.AreAnyWordsRunning)
 
-        WordUtil.KillWordApplications()
+        Assert.IsTrue(WordUtil.KillWordApplications())
 
         Assert.AreEqual(0, WordUtil.getNumberOfWordsRunning)
         Assert.IsFalse(WordUtil.AreAnyWordsRunning)

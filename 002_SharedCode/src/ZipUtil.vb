@@ -82,6 +82,7 @@ Public Class ZipUtil
         Dim entry As ZipEntry = zipFile.GetEntry(entryName)
 
         If (entry Is Nothing) Then
+            zipFile.Close()
             Return Nothing
         End If
         Dim stream As Stream = zipFile.GetInputStream(entry)

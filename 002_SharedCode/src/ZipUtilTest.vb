@@ -41,7 +41,11 @@ Imports System.IO
     <Test()> Public Sub GetZipEntryFromFile()
         Dim zipFilename = Path.Combine(myTestDirectory, "zipTest.zip")
         Assert.AreEqual(System.Text.Encoding.ASCII.GetBytes("two" & vbLf), ZipUtil.getZipEntry(zipFilename, "2.txt"))
-        Assert.IsNull(ZipUtil.getZipEntry(zipFilename, "missing.txt"))
+        Dim copy As String = Path.Combine(myTempDirectory, "zipTest.zip")
+        File.Copy(zipFilename, copy)
+        Assert.IsNull(ZipUtil.getZipEntry(copy, "missing.txt"))
+        ' The archive is closed again, so the file can be written.
+        File.Open(copy, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
     End Sub
 
     <Test()> Public Sub CompressGivesGZipData()

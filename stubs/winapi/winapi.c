@@ -1,11 +1,12 @@
 /*
- * Stand-in for the Windows DLLs that SharedCode declares (kernel32.dll, shell32.dll), so that
- * the library runs under Mono on Linux. SharedCode.dll.config maps both names to this library.
+ * Stand-in for the Windows DLLs that SharedCode declares (kernel32.dll, shell32.dll, user32.dll),
+ * so that the library runs under Mono on Linux. SharedCode.dll.config maps them to this library.
  *   GetPrivateProfileStringA, WritePrivateProfileStringA, GetPrivateProfileSectionA: real INI
  *     file reading and writing, with the Windows results that IniFile relies on.
  *   SetProcessWorkingSetSize: answers success; Linux trims memory by itself.
  *   ExtractIconEx: there are no icon resources here, so it hands out blank icons
  *     (32x32 large, 16x16 small) as libgdiplus bitmaps, which Mono's Icon.FromHandle takes.
+ *   DestroyIcon: frees such a bitmap.
  */
 #include <ctype.h>
 #include <dlfcn.h>
@@ -266,4 +267,11 @@ int ExtractIconExA(const void *file, int index, void **large, void **small, int 
 int ExtractIconExW(const void *file, int index, void **large, void **small, int count)
 {
     return ExtractIconEx(file, index, large, small, count);
+}
+
+int DestroyIcon(void *icon)
+{
+    static int (*disposeImage)(void *);
+    if (!disposeImage) disposeImage = (int (*)(void *))dlsym(dlopen("libgdiplus.so.0", RTLD_LAZY), "GdipDisposeImage");
+    return icon && disposeImage(icon) == 0;
 }

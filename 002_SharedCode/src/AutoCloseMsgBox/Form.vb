@@ -37,7 +37,8 @@ Public Class Form
 
 
     ''' <summary>
-    ''' Set just before each Close in this class.
+    ''' Set just before each Close in this class. A button's Close also stops the countdown, so it
+    ''' cannot replace the choice later.
     ''' </summary>
     Public Result As Result
     Private _dialogType As DialogType
@@ -227,6 +228,7 @@ Public Class Form
         Else
             Result = AutoCloseMsgBox.Result.Yes
         End If
+        timerCloseForm.Stop()
         Me.Close()
     End Sub
     Private Sub cmdNo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdNo.Click
@@ -235,6 +237,7 @@ Public Class Form
         Else
             Result = AutoCloseMsgBox.Result.No
         End If
+        timerCloseForm.Stop()
         Me.Close()
     End Sub
 
@@ -339,6 +342,7 @@ Public Class Form
         Else
             Result = AutoCloseMsgBox.Result.Ok
         End If
+        timerCloseForm.Stop()
         Me.Close()
 
     End Sub

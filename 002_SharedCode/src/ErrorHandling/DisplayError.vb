@@ -67,6 +67,7 @@ Namespace ErrorHandling
 				frm.ErrorDetails = e.details
 				frm.ShowDetailsBttn = e.showDetails
 				frm.ShowDialog()
+				frm.Dispose()
 			End If
 		End Sub
 
