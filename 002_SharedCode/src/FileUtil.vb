@@ -140,7 +140,7 @@ Public Class FileUtil
         Dim bytes() As Byte
         Try
             ' FileMode.Open throws if the file does not exist.
-            hashStream = New FileStream(filename, FileMode.Open)
+            hashStream = New FileStream(filename, FileMode.Open, FileAccess.Read)
             bytes = algorithm.ComputeHash(hashStream)
         Finally
             ' The stream is closed even when hashing throws.
@@ -202,8 +202,12 @@ Public Class FileUtil
         End If
         Dim outputStream As FileStream = File.Create(filename)
         Dim binWriter As New BinaryWriter(outputStream)
-        binWriter.Write(bytes)
-        binWriter.Close()
+        Try
+            binWriter.Write(bytes)
+        Finally
+            ' Also closes the file when the write fails.
+            binWriter.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -416,6 +420,8 @@ Public Class FileUtil
     Public Shared Function GetFileDate(ByVal Name As String) As DateTime
         Try
             Dim fInfo As New FileInfo(Name)
+            ' CreationTime gives a placeholder date for a missing file instead of throwing.
+            If Not fInfo.Exists Then Return Now
             Return fInfo.CreationTime
         Catch ex As FileNotFoundException
             Return Now
@@ -524,8 +530,10 @@ Public Class FileUtil
         dataStream = dataResponse.GetResponseStream()
 
         ' A response without a "valid" header is treated as a failure even when the request itself
-        ' succeeded.
+        ' succeeded. Closing the response frees its connection; streamToByteArray closes the
+        ' stream otherwise.
         If (dataResponse.Headers.Get("valid") Is Nothing) Then
+            dataResponse.Close()
             Throw New Exception("Unable to retrieve file: " & filename)
         End If
 

@@ -49,10 +49,12 @@ Public Class IniFile
             entry = New StringBuilder()
             For j = 0 To i - 1
                 If returnedString(j) <> 0 Then
-                    ' ChrW maps each byte to the character with the same code, 0 to 255.
+                    ' One character for each byte, so the entry's length is its byte count.
                     entry.Append(ChrW(returnedString(j)))
                 Else
                     If entry.Length > 0 Then
+                        ' Its bytes are then decoded in the ANSI code page, as getIniParameter's are.
+                        entry = New StringBuilder(Encoding.Default.GetString(returnedString, j - entry.Length, entry.Length))
                         ' A line without "=" makes Substring throw, and a repeated key makes
                         ' Hashtable.Add throw.
                         key = entry.ToString.Substring(0, entry.ToString.IndexOf("="))

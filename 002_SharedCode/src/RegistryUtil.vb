@@ -37,11 +37,11 @@ Public Class RegistryUtil
 				Case AccessType.LocalMachine
 					' CreateSubKey also creates missing parent keys. The key is then opened
 					' writable for the write below.
-					Registry.LocalMachine.CreateSubKey(key)
+					Registry.LocalMachine.CreateSubKey(key).Close()
 					' Now open the key as writeable.
 					regKey = Registry.LocalMachine.OpenSubKey(key, True)
 				Case AccessType.CurrentUser
-					Registry.CurrentUser.CreateSubKey(key)
+					Registry.CurrentUser.CreateSubKey(key).Close()
 					' Now open the key as writeable.
 					regKey = Registry.CurrentUser.OpenSubKey(key, True)
 			End Select
@@ -54,6 +54,7 @@ Public Class RegistryUtil
 		Else
 			regKey.SetValue(name, value.ToString)
 		End If
+		regKey.Close()
 
 	End Sub
 
@@ -67,9 +68,9 @@ Public Class RegistryUtil
 		Dim regKey As RegistryKey
 		Select Case type
 			Case AccessType.LocalMachine
-				regKey = Registry.LocalMachine.OpenSubKey(key, True)
+				regKey = Registry.LocalMachine.OpenSubKey(key)
 			Case AccessType.CurrentUser
-				regKey = Registry.CurrentUser.OpenSubKey(key, True)
+				regKey = Registry.CurrentUser.OpenSubKey(key)
 		End Select
 
 		If regKey Is Nothing Then
@@ -78,6 +79,7 @@ Public Class RegistryUtil
 
 		' Read value
 		Dim tmpVal As String = CStr(regKey.GetValue(name))
+		regKey.Close()
 		' A missing value returns the default with Nothing turned into "". An empty stored string
 		' returns defaultValue unchanged, which may be Nothing.
 		If tmpVal Is Nothing Then Return TextUtil.NothingToBlank(defaultValue)

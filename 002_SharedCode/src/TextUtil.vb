@@ -34,7 +34,9 @@ Public Class TextUtil
     Public Shared Function RemoveHTMLComments(ByVal htmlText As String) As String
         While htmlText.IndexOf("<!--") <> -1
             Dim startComment As Integer = htmlText.IndexOf("<!--")
-            Dim endComment As Integer = htmlText.IndexOf("-->")
+            Dim endComment As Integer = htmlText.IndexOf("-->", startComment)
+            ' A comment that is never closed runs to the end of the text.
+            If endComment = -1 Then endComment = htmlText.Length - 3
             ' Replace drops every copy of this comment text at once. The +3 includes the
             ' closing "-->" in what is removed.
             htmlText = htmlText.Replace(htmlText.Substring(startComment, endComment - startComment + 3), "")
@@ -50,8 +52,9 @@ Public Class TextUtil
             htmlText = RemoveHTMLComments(htmlText)
 
             ' A quoted attribute value is matched whole, so a ">" inside quotes does not end
-            ' the tag.
-            Dim strRegex As Object = New Regex("<(?:[^>'""]*|(['""]).*?\1)*>")
+            ' the tag. Other characters are matched one at a time, so a "<" that no ">" follows
+            ' fails without trying every way of splitting the text after it.
+            Dim strRegex As Object = New Regex("<(?:[^>'""]|(['""]).*?\1)*>")
             Dim cleanText As String = strRegex.Replace(htmlText, "")
             strRegex = Nothing
             Return RemoveCartridgeReturns(cleanText)
@@ -69,6 +72,7 @@ Public Class TextUtil
     Public Shared Function GetTextSize(ByVal text As String, ByRef theLabel As Label) As SizeF
         Dim g As Graphics = theLabel.CreateGraphics()
         Dim sizeF As SizeF = g.MeasureString(text, theLabel.Font)
+        g.Dispose()
         Return sizeF
     End Function
 
@@ -147,10 +151,12 @@ End Class
         Assert.AreEqual(TextUtil.RemoveCartridgeReturns(vbCrLf + "A" + vbCrLf), "A")
     End Sub
 
-    <Test()> Public Sub testRemoveAllHTML()
+    <Test(), Timeout(10000)> Public Sub testRemoveAllHTML()
         ' Comments are stripped before tags and both line breaks are dropped, which leaves
         ' only "asdf".
         Assert.AreEqual(TextUtil.RemoveAllHTML(vbCrLf + "<html>asdf</html>" + vbCrLf + "<!--comments-->"), "asdf")
+        ' A lone "<" that no ">" closes is kept as text.
+        Assert.AreEqual("1 < 2 and 3 is more than 2 and than 1", TextUtil.RemoveAllHTML("1 < 2 and 3 is more than 2 and than 1"))
     End Sub
 
     <Test()> Public Sub testN2B()

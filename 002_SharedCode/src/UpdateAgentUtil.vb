@@ -25,9 +25,10 @@ Public Class UpdateAgentUtil
     Public Shared Function isPatchAvailable(ByVal appTitle As String, ByVal installedVersion As String, ByVal serverURI As String) As Boolean
         Dim patchList As Collection = getPatchList(appTitle, serverURI)
 
-        ' An empty list gives False. A single newer line is enough for True.
+        ' An empty list gives False. A single newer line is enough for True; blank lines are passed
+        ' over.
         For Each patchVersion As Object In patchList
-            If calculateLong(installedVersion) < calculateLong(patchVersion) Then
+            If patchVersion <> "" AndAlso calculateLong(installedVersion) < calculateLong(patchVersion) Then
                 Return True
             End If
         Next

@@ -31,6 +31,7 @@ Public Class WindowsUtil
         Else
             Log.logEvent("Cannot start " + serviceName + ", it is not stopped: " & myService.Status)
         End If
+        myService.Dispose()
     End Sub
 
     Public Shared Sub stopService(ByVal serviceName As String)
@@ -45,6 +46,7 @@ Public Class WindowsUtil
         Else
             Log.logEvent("Cannot stop " + serviceName + ", it is not running: " & myService.Status)
         End If
+        myService.Dispose()
     End Sub
 
     '    Windows 2000 = NT 5.0
@@ -63,7 +65,9 @@ Public Class WindowsUtil
                     Case 0
                         Temp = "Windows 95"
                     Case 10
-                        Ver = OS.Version.Revision.ToString
+                        ' Second Edition is build 2222, the low word of the build number, with "A" as
+                        ' its service pack text.
+                        Ver = (OS.Version.Build And &HFFFF).ToString & OS.ServicePack.Trim
                         If Ver = "2222A" Then
                             Temp = "Windows 98 Second Edition"
                         Else
@@ -114,12 +118,15 @@ Public Class WindowsUtil
     Public Shared Function killProcessByName(ByVal processName As String) As Boolean
         Dim myProcesses As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName(processName)
         Dim i As Short
+        ' True when every matching process was killed.
+        killProcessByName = True
         For i = 0 To myProcesses.Length - 1
             Try
                 ' Errors are swallowed so that one failure does not stop the remaining kills.
-                killProcess(myProcesses(i))
+                If Not killProcess(myProcesses(i)) Then killProcessByName = False
             Catch ex As Exception
             End Try
+            myProcesses(i).Dispose()
         Next i
     End Function
 

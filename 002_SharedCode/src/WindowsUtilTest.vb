@@ -34,9 +34,10 @@ Imports NUnit.Framework
     End Sub
 
     ''' <summary>
-    ''' Passes only if getPrinterNames raises ManagementException once the spooler is down.
+    ''' Passes only if getPrinterNames raises Win32Exception once the spooler is down: the printer
+    ''' list cannot be read then.
     ''' </summary>
-    <Test(), ExpectedException(GetType(System.Management.ManagementException))> Public Sub GetPrinterNames_SpoolerNotStarted()
+    <Test(), ExpectedException(GetType(System.ComponentModel.Win32Exception))> Public Sub GetPrinterNames_SpoolerNotStarted()
         Dim printerNames As System.Collections.ArrayList
 
         'Stop the spooler service
@@ -102,7 +103,7 @@ Imports NUnit.Framework
         For i2 = 0 To wordProcesses.Length - 1
             Try
                 Assert.IsTrue(WindowsUtil.killProcess(wordProcesses(i2)))
-            Catch ex As Exception
+            Catch ex As Exception When Not TypeOf ex Is AssertionException
 
             End Try
         Next
@@ -152,6 +153,8 @@ Imports NUnit.Framework
         Dim controller As New System.ServiceProcess.ServiceController()
         controller.ServiceName = "spooler"
         Try
+            ' A spooler that is still stopping cannot be started until it has stopped.
+            If controller.Status = ServiceProcess.ServiceControllerStatus.StopPending Then controller.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
             controller.Start()
         Catch ex As Exception
 
