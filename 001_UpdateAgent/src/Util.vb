@@ -123,7 +123,8 @@ Public Class Util
     End Function
     Private Shared Sub applyNeededPatches(ByRef appTitle As Object, ByRef appPath As String, ByRef appVersion As String, ByRef theLabel As Label)
         For Each patchversion As Object In getPatchList(appTitle, JezebelClusterURL)
-            applyPatch(appTitle, appPath, appVersion, patchversion, theLabel)
+            ' A blank line in the patch list names no version.
+            If patchversion <> "" Then applyPatch(appTitle, appPath, appVersion, patchversion, theLabel)
         Next
     End Sub
     Private Shared Function addMessage(ByRef newMessage As String)
