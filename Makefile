@@ -8,5 +8,5 @@ build:
 	dotnet build UpdateAgent.slnx
 
 test: build
-	xvfb-run -a mono $(NUNIT) -nologo 002_SharedCode/src/bin/Debug/net48/SharedCode.dll \
-		001_UpdateAgent/test/bin/Debug/net48/UpdateAgentTest.dll
+	xvfb-run -a mono $(NUNIT) -nologo SharedCode/src/bin/Debug/net48/SharedCode.dll \
+		UpdateAgent/test/bin/Debug/net48/UpdateAgentTest.dll
