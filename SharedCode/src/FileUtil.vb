@@ -73,7 +73,7 @@ Public Class FileUtil
             ' Byte values cycle 0 to 254, so 255 never appears.
             bytes(index) = CByte(index Mod 255)
         Next
-        writeFile(filename, bytes)
+        WriteFile(filename, bytes)
     End Sub
 
 
@@ -157,7 +157,7 @@ Public Class FileUtil
     ''' <param name="newValue">Integer</param>
     ''' <param name="numBytesToReplace">Integer</param>
     Public Shared Sub ReplaceByte(ByVal filename As String, ByVal index As Short, ByVal newValue As Short, ByVal numBytesToReplace As Short)
-        Dim bytes() As Byte = readFile(filename)
+        Dim bytes() As Byte = ReadFile(filename)
         ' If the range would run past the end of the file, nothing is written and no error is
         ' raised.
         If (index + numBytesToReplace > bytes.Length) Then
@@ -167,7 +167,7 @@ Public Class FileUtil
                 ' CByte throws OverflowException when newValue is outside 0 to 255.
                 bytes(index + currIndex) = CByte(newValue)
             Next
-            writeFile(filename, bytes)
+            WriteFile(filename, bytes)
         End If
     End Sub
 

@@ -9,7 +9,7 @@ Imports NUnit.Framework
 
 	Dim myTempDir As String
 	Dim testRoot As String
-	<Setup()> Overrides Sub SetUp()
+	<SetUp()> Overrides Sub SetUp()
 		MyBase.SetUp()
 
 		' File.Delete does not throw when the file is missing. Tests that point the shared instance

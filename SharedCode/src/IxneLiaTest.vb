@@ -29,7 +29,7 @@ Public Class IxneLiaTest
 		End Set
 	End Property
 
-	<Setup()> Public Overridable Sub SetUp()
+	<SetUp()> Public Overridable Sub SetUp()
         ' The first test data location is used when its program.ini exists, otherwise the second
         ' one. Settings read through Config then come from that file.
         If File.Exists("D:/Data/Development/DotNet/TestData/program.ini") Then

@@ -30,7 +30,7 @@ Public Class LogFile
 	Private ReadOnly Property FileSize() As Integer
 		Get
 			Try
-				Return FileUtil.getFileSize(_fileLoc)
+				Return FileUtil.GetFileSize(_fileLoc)
 			Catch ex As Exception
 			End Try
 		End Get
@@ -65,7 +65,7 @@ Public Class LogFile
 
 		'--- Read in the last of the log file
 		Try
-			originalSize = FileUtil.getFileSize(_fileLoc)
+			originalSize = FileUtil.GetFileSize(_fileLoc)
 			If originalSize < _minSize Then Exit Sub
 		Catch ex As Exception
 			ShowError("Unable to determine the size of the current log file. " & ex.Message & vbCrLf & "Log file was not cleaned.")

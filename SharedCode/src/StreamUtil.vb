@@ -1,5 +1,4 @@
 Imports System.IO
-Imports nunit.framework
 
 Public Class StreamUtil
     ''' <summary>

@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Text.RegularExpressions
-Imports nunit.framework
+Imports NUnit.Framework
 
 Public Class TextUtil
     ''' <summary>

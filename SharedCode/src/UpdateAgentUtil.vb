@@ -1,6 +1,5 @@
 Imports System.Text
 Imports System.IO
-Imports nunit.framework
 
 Public Class UpdateAgentUtil
     Enum UpdateType

@@ -1,5 +1,5 @@
 Imports System.Text
-Imports nunit.framework
+Imports NUnit.Framework
 
 <TestFixture()> Public Class UpdateAgentUtilTest
     Private applicationListFile As Byte()

@@ -2,7 +2,7 @@ Imports System
 Imports System.Net
 Imports System.IO
 Imports System.Text
-Imports nunit.framework
+Imports NUnit.Framework
 
 Public Class WebUtil
     ''' <summary>
