@@ -61,7 +61,7 @@ Public Class Util
         If isPatchNeeded(appVersion, patchversion) Then
             patchesApplied = True
             updateLabel(theLabel, "Applying patch " & patchversion & "...")
-            Dim fromStore As Object = "patch.sc"
+            Dim scriptName As String = "patch.sc"
             updateLabel(theLabel, "Downloading patch " & patchversion & "...")
 
             RaiseEvent downloadingPatchBegin()
@@ -70,10 +70,10 @@ Public Class Util
 
             RaiseEvent downloadingPatchFinish()
 
-            Dim patchStream As Byte() = SharedCode.ZipUtil.getZipEntry(patchZipFile, fromStore)
-            If patchStream Is Nothing Then Throw New ProjectExceptions.ZipEntryNotFound(fromStore)
+            Dim scriptBytes As Byte() = SharedCode.ZipUtil.getZipEntry(patchZipFile, scriptName)
+            If scriptBytes Is Nothing Then Throw New ProjectExceptions.ZipEntryNotFound(scriptName)
 
-            Dim ms As New IO.MemoryStream(patchStream)
+            Dim ms As New IO.MemoryStream(scriptBytes)
 
             Dim sr As New IO.StreamReader(ms, System.Text.Encoding.ASCII)
 
@@ -127,15 +127,15 @@ Public Class Util
             If patchversion <> "" Then applyPatch(appTitle, appPath, appVersion, patchversion, theLabel)
         Next
     End Sub
-    Private Shared Function addMessage(ByRef newMessage As String)
+    Private Shared Sub addMessage(ByRef newMessage As String)
         messages.Add(newMessage)
-    End Function
+    End Sub
     Public Shared Function getMessages() As Collection
         Return messages
     End Function
-    Public Shared Function clearMessages()
+    Public Shared Sub clearMessages()
         messages = New Collection
-    End Function
+    End Sub
     Public Shared Function FileExists(ByVal FileFullPath As String) As Boolean
         If FileFullPath = "" Then Return False
         Dim file As New System.IO.FileInfo(FileFullPath)
