@@ -239,12 +239,11 @@ Public Class LogFile
 
 
 			If canLog Then
-				Dim tmpThread As Object
-				tmpThread = Threading.Thread.CurrentThread.Name
+				Dim threadName As String = Threading.Thread.CurrentThread.Name
 				' An unnamed thread has Name Nothing, which equals "" in VB, so it is labelled
 				' NoName.
-				If tmpThread = "" Then
-					tmpThread = "NoName"
+				If threadName = "" Then
+					threadName = "NoName"
 				End If
 
 				Try
@@ -252,7 +251,7 @@ Public Class LogFile
 					' would block Clean's rename.
 					_writer = File.AppendText(_fileLoc)
 					' Date padded to 10 characters and time to 12, then " [thread] - text".
-					_writer.WriteLine("{0,10:MM/dd/yyyy}{0,12:hh:mm:ss tt}{1,1}", Now, " [" & tmpThread & "] - " & [text])
+					_writer.WriteLine("{0,10:MM/dd/yyyy}{0,12:hh:mm:ss tt}{1,1}", Now, " [" & threadName & "] - " & [text])
 
 				Catch ex As Exception
 					ShowError("Unable to add entry to log file. " & ex.Message)
@@ -260,8 +259,7 @@ Public Class LogFile
 					If Not (_writer Is Nothing) Then
 
 						_writer.Close()
-						Dim nowDate As Date = Now()
-						Debug.WriteLine(nowDate.ToLongTimeString & " [" & tmpThread & "] - " & [text])
+						Debug.WriteLine(Now.ToLongTimeString & " [" & threadName & "] - " & [text])
 					End If
 				End Try
 			End If

@@ -54,9 +54,8 @@ Public Class TextUtil
             ' A quoted attribute value is matched whole, so a ">" inside quotes does not end
             ' the tag. Other characters are matched one at a time, so a "<" that no ">" follows
             ' fails without trying every way of splitting the text after it.
-            Dim strRegex As Object = New Regex("<(?:[^>'""]|(['""]).*?\1)*>")
-            Dim cleanText As String = strRegex.Replace(htmlText, "")
-            strRegex = Nothing
+            Dim htmlTag As New Regex("<(?:[^>'""]|(['""]).*?\1)*>")
+            Dim cleanText As String = htmlTag.Replace(htmlText, "")
             Return RemoveCartridgeReturns(cleanText)
         Catch ex As Exception
             ' Any failure is rethrown as a plain Exception, with the original kept as

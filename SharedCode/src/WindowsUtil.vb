@@ -54,48 +54,48 @@ Public Class WindowsUtil
     '    Windows Server 2003 family = NT 5.2x
     Public Shared Function OS_Version() As String
         Dim OS As OperatingSystem = Environment.OSVersion
-        Dim Temp As String
-        Dim Ver As String
+        Dim osName As String
+        Dim buildAndServicePack As String
 
-        ' A platform or version not listed, such as NT major 6, leaves Temp unset, and the
+        ' A platform or version not listed, such as NT major 6, leaves osName unset, and the
         ' function returns Nothing.
         Select Case OS.Platform
             Case PlatformID.Win32Windows
                 Select Case OS.Version.Minor
                     Case 0
-                        Temp = "Windows 95"
+                        osName = "Windows 95"
                     Case 10
                         ' Second Edition is build 2222, the low word of the build number, with "A" as
                         ' its service pack text.
-                        Ver = (OS.Version.Build And &HFFFF).ToString & OS.ServicePack.Trim
-                        If Ver = "2222A" Then
-                            Temp = "Windows 98 Second Edition"
+                        buildAndServicePack = (OS.Version.Build And &HFFFF).ToString & OS.ServicePack.Trim
+                        If buildAndServicePack = "2222A" Then
+                            osName = "Windows 98 Second Edition"
                         Else
-                            Temp = "Windows 98"
+                            osName = "Windows 98"
                         End If
                     Case 90
-                        Temp = "Windows Me"
+                        osName = "Windows Me"
                 End Select
             Case PlatformID.Win32NT
                 Select Case OS.Version.Major
                     Case 3
-                        Temp = "Windows NT 3.51"
+                        osName = "Windows NT 3.51"
                     Case 4
-                        Temp = "Windows NT 4.0"
+                        osName = "Windows NT 4.0"
                     Case 5
                         If OS.Version.Minor = 0 Then
-                            Temp = "Windows 2000"
+                            osName = "Windows 2000"
                         ElseIf OS.Version.Minor = 1 Then
-                            Temp = "Windows XP"
+                            osName = "Windows XP"
                         ElseIf OS.Version.Minor = 2 Then
-                            Temp = "Windows Server 2003"
+                            osName = "Windows Server 2003"
                         Else
-                            Temp = "Unknown Windows Version"
+                            osName = "Unknown Windows Version"
                         End If
                 End Select
         End Select
 
-        Return Temp
+        Return osName
     End Function
 
     Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal hProcess As IntPtr, _

@@ -48,16 +48,15 @@ Public Class ZipUtil
         Dim zipIn As New ZipInputStream(New MemoryStream(zipBytes))
         Dim entry As ZipEntry = zipIn.GetNextEntry()
 
-        ' Works as a keep-searching flag: the loop stops when the entry is found or the entries
-        ' run out.
-        Dim found As Boolean = True
+        ' The loop stops when the entry is found or the entries run out.
+        Dim searching As Boolean = True
         Dim success = False
 
-        While (found)
+        While (searching)
             If entry Is Nothing Then
-                found = False
+                searching = False
             ElseIf entry.Name.Equals(entryName) Then
-                found = False
+                searching = False
                 success = True
             Else
                 entry = zipIn.GetNextEntry()

@@ -186,7 +186,7 @@ Public Class Form
         End Set
     End Property
 
-    Private Sub FormCustomMsgBox_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+    Private Sub Form_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         MyClass.CancelButton = cmdNo
 
         ''defaults to center in parent
@@ -309,17 +309,17 @@ Public Class Form
     ''' link's MouseDown, before the click takes focus, so the focus recorded is the one from before
     ''' the click.
     ''' </summary>
-    Private Function FocusedControl(ByVal cntrl As Control) As Control
+    Private Sub RememberFocusedControl(ByVal cntrl As Control)
         Dim subCntrl As Control
         For Each subCntrl In cntrl.Controls
             System.Diagnostics.Debug.WriteLine(subCntrl.Name & " - " & subCntrl.Focused.ToString)
-            FocusedControl(subCntrl)
+            RememberFocusedControl(subCntrl)
             If subCntrl.Focused Then
                 _lastFocusOn = subCntrl
                 Exit For
             End If
         Next
-    End Function
+    End Sub
 
     Private Sub linklblStopAutoClose_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linklblStopAutoClose.LinkClicked
         ''stop the autoclose count
@@ -333,7 +333,7 @@ Public Class Form
     End Sub
 
     Private Sub linklblStopAutoClose_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles linklblStopAutoClose.MouseDown
-        FocusedControl(Me)
+        RememberFocusedControl(Me)
     End Sub
 
     Private Sub cmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOk.Click
