@@ -51,7 +51,7 @@ Public Class CollectionUtil
                                            ByVal fromStack As Stack) As Stack
 
         Dim returnStack As New Stack
-        Dim currObj As Object = New Object
+        Dim currObj As Object
 
         Do While (fromStack.Count > 0)
             ' Drains fromStack. A Nothing element throws at Equals.

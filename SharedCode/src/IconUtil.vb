@@ -1,5 +1,4 @@
 Option Explicit On
-Imports Microsoft.Win32
 
 ''' <summary>
 ''' Each shared icon is extracted on first get and cached. A setter replaces the cached icon, and
@@ -133,9 +132,6 @@ Public Class IconUtil
 		'
 		Dim phiconLarge() As IntPtr = {IntPtr.Zero}
 		Dim phiconSmall() As IntPtr = {IntPtr.Zero}
-		Dim hKEY As RegistryKey
-		hKEY = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\ShellIcons()")
-
 		' nIcons = 1 extracts only the icon at index, and each one-element array receives one
 		' handle.
 		ExtractIconEx(executable, index, phiconLarge, phiconSmall, 1)

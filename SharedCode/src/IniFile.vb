@@ -100,10 +100,8 @@ Public Class IniFile
 	Public Function getIniParameter(ByVal section As String, ByVal parameter As String, ByVal defaultValue As String) As String
 		' DECLARATION
 		Dim strHolder As New StringBuilder(256)
-		' INITIALIZATION
-		Dim iLength As String = ""
 		' FUNCTION CALL
-		If GetPrivateProfileString(section, parameter, iLength, strHolder, strHolder.Capacity, fileLoc) <> 0 Then
+		If GetPrivateProfileString(section, parameter, "", strHolder, strHolder.Capacity, fileLoc) <> 0 Then
 			' SUCCESS
 			Return strHolder.ToString
 		Else

@@ -49,8 +49,7 @@ Public Class RegistryUtil
 
 		' Integers are stored as DWORD values; everything else is stored as its string form.
 		If value.GetType Is GetType(Integer) Then
-			Dim iVal As Integer = Convert.ToInt32(value)
-			regKey.SetValue(name, iVal)
+			regKey.SetValue(name, value)
 		Else
 			regKey.SetValue(name, value.ToString)
 		End If

@@ -10,7 +10,6 @@ Public Class WindowsUtil
     Public Shared KILL_TIMEOUT As Short = 10000
 
     Public Shared Function getPrinterNames() As ArrayList
-        Dim pd As New PrintDocument()
         Dim myPrinterArrayList As New ArrayList
         For Each printer As String In PrinterSettings.InstalledPrinters
             Log.logEvent("loading windows printer - " + printer)
