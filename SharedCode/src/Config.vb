@@ -2,7 +2,7 @@
 ''' Static access to settings kept in an INI file. All callers share one IniFile instance.
 ''' </summary>
 Public Class Config
-    Private Shared filename As String = System.AppDomain.CurrentDomain.BaseDirectory & "\\program.ini"
+    Private Shared filename As String = System.AppDomain.CurrentDomain.BaseDirectory & "\program.ini"
     Private Shared configIniFile As IniFile = New IniFile(filename)
     Enum YesNoOption
         Undefined = 0

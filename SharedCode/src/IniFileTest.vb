@@ -23,7 +23,7 @@ Imports NUnit.Framework
 
 	End Sub
 
-	Private Shared filename As String = AppDomain.CurrentDomain.BaseDirectory & "\\test.ini"
+	Private Shared filename As String = AppDomain.CurrentDomain.BaseDirectory & "\test.ini"
 	''' <summary>
 	''' Created once per AppDomain and reused by every test in the fixture.
 	''' </summary>

@@ -3,7 +3,7 @@
 ''' writing to logs\logfile.txt under the application folder.
 ''' </summary>
 Public Class Log
-  Private Shared filename As String = AppDomain.CurrentDomain.BaseDirectory & "\\logs\\logfile.txt"
+  Private Shared filename As String = AppDomain.CurrentDomain.BaseDirectory & "\logs\logfile.txt"
   Private Shared currentLog As LogFile = New LogFile(filename)
 
   Public Shared Property autoClean() As Integer
