@@ -68,7 +68,7 @@ Imports NUnit.Framework
         WindowsUtil.KILL_TIMEOUT = 0
         'Kill the word processes
         Dim wordProcesses() As Process
-        wordProcesses = Process.GetProcessesByName("WINWORD")
+        wordProcesses = Process.GetProcessesByName(WordUtil.WORD_PROCESS_NAME)
         Dim i2 As Short
         ' Each kill is wrapped so one failure does not stop the attempts on the remaining
         ' processes.
@@ -82,7 +82,7 @@ Imports NUnit.Framework
 
         ' With a zero timeout the kills are expected not to finish, so some WINWORD processes
         ' should remain.
-        Assert.IsTrue((Process.GetProcessesByName("WINWORD").Length > 0))
+        Assert.IsTrue((Process.GetProcessesByName(WordUtil.WORD_PROCESS_NAME).Length > 0))
 
     End Sub
 
@@ -98,7 +98,7 @@ Imports NUnit.Framework
         WindowsUtil.KILL_TIMEOUT = 10000
         'Kill the word processes
         Dim wordProcesses() As Process
-        wordProcesses = Process.GetProcessesByName("WINWORD")
+        wordProcesses = Process.GetProcessesByName(WordUtil.WORD_PROCESS_NAME)
         Dim i2 As Short
         For i2 = 0 To wordProcesses.Length - 1
             Try
@@ -109,7 +109,7 @@ Imports NUnit.Framework
         Next
 
         ' Make sure no word processes are running
-        Assert.AreEqual(0, Process.GetProcessesByName("WINWORD").Length)
+        Assert.AreEqual(0, Process.GetProcessesByName(WordUtil.WORD_PROCESS_NAME).Length)
 
     End Sub
 
