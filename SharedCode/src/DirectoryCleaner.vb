@@ -83,13 +83,10 @@ Public Class DirectoryCleaner
         Dim filesInDirectory As String() = IO.Directory.GetFiles(folderPath)
         Dim fileInFolder As String
         For Each fileInFolder In filesInDirectory
-            Dim Age As Integer
-            Dim today As Date = Now()
-            Dim tempTimeSpan As TimeSpan = today.Subtract(IO.File.GetLastWriteTime(fileInFolder))
             ' Days are truncated: a file written 47 hours ago is 1 day old and one written 23
             ' hours ago is 0. With days = 0, every file is deleted.
-            Age = tempTimeSpan.Days
-            If Age >= days Then
+            Dim age As Integer = Now.Subtract(IO.File.GetLastWriteTime(fileInFolder)).Days
+            If age >= days Then
                 IO.File.Delete(fileInFolder)
                 Log.logEvent("deleted " & fileInFolder)
             End If
